@@ -37,7 +37,7 @@ Public MustInherit Class Harness
         For Each form As Form In Application.OpenForms.Cast(Of Form).OrderBy(Function(f) TypeOf f Is MainForm).ToList()
             form.Close()
         Next
-        Application.DoEvents()
+        Application.DoEvents() ' lets the closing handlers finish before the next test opens its forms
         For Each mach3 As Process In Process.GetProcessesByName("Mach3")
             mach3.Kill()
             mach3.WaitForExit()
