@@ -73,7 +73,7 @@ Public Class ModbusServer
                     Next
                     Return response
                 Case 6
-                    holdingRegisters(address) = count
+                    holdingRegisters(address) = Word(pdu, 3)
                     Return pdu.Take(5).ToArray()
                 Case 16
                     If address + count > 65536 Then Return {functionCode Or &H80, 2}
