@@ -99,6 +99,10 @@ Public MustInherit Class Harness
 
     Protected Sub StartMach3()
         Process.Start(Path.Combine(StandIn, "Mach3.exe"))
+        WaitForMach3()
+    End Sub
+
+    Protected Shared Sub WaitForMach3()
         WaitFor(Function() Process.GetProcessesByName("Mach3").Length > 0)
     End Sub
 
@@ -113,6 +117,10 @@ Public MustInherit Class Harness
 
     Protected Shared Function Invoke(target As Object, method As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(method, Flags).Invoke(target, args)
+    End Function
+
+    Protected Shared Function ModClientOf(form As MainForm) As Object
+        Return form.GetType().GetField("ModClient", Flags).GetValue(form)
     End Function
 
     Protected Shared Sub Tick(form As MainForm)

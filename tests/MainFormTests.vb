@@ -110,7 +110,7 @@ Public Class MainFormTests
     <Test>
     Public Sub StatusReportsLostConnectionAndFailingReads()
         Dim form As MainForm = OpenMain()
-        Dim client As Object = form.GetType().GetField("ModClient", Flags).GetValue(form)
+        Dim client As Object = ModClientOf(form)
         client.Disconnect()
         Tick(form)
         Assert.That({form.Msglabel.Text, form.Msglabel.ForeColor}, [Is].EqualTo({My.Resources.Uyari2, Color.Black}))
@@ -177,7 +177,7 @@ Public Class MainFormTests
         My.Settings.mach3profile = "Mach3Mill"
         Tick(form)
         form.StartMach3.PerformClick()
-        WaitFor(Function() Process.GetProcessesByName("Mach3").Length > 0)
+        WaitForMach3()
         Dim mach3 As Process = Process.GetProcessesByName("Mach3")(0)
         Assert.That(File.ReadAllText("/proc/" & mach3.Id & "/cmdline"), Does.EndWith("/p" & vbNullChar & "Mach3Mill" & vbNullChar))
         form.StartMachCheckbox.Checked = True
@@ -185,13 +185,13 @@ Public Class MainFormTests
         mach3.WaitForExit()
         Reopen(form)
         OpenMain()
-        WaitFor(Function() Process.GetProcessesByName("Mach3").Length > 0)
+        WaitForMach3()
     End Sub
 
     <Test>
     Public Sub ClosingStopsFileServerAndModbusClient()
         Dim form As MainForm = OpenMain()
-        Dim client As Object = form.GetType().GetField("ModClient", Flags).GetValue(form)
+        Dim client As Object = ModClientOf(form)
         form.Close()
         Assert.That(client.Connected, [Is].False)
         Assert.Throws(Of SocketException)(Sub() Phone("start"))
