@@ -40,6 +40,15 @@ Public Class SettingFormTests
         settings = My.Forms.SettingForm
         settings.Show()
         Assert.That(settings.ProfileListBox.SelectedItem Is Nothing And Not settings.PanelSet.Visible)
+        settings.ProfileListBox.SelectedItem = "Mach3Mill"
+        Dim other As String = Directory.CreateDirectory(Mach3Folder & "2").FullName
+        Answer(AddressOf settings.ButtonDirectory.PerformClick, Pick(other))
+        Assert.That(My.Settings.mach3profile = "Mach3Mill" And Not settings.PanelSet.Visible)
+        settings.Close()
+        Directory.Delete(other)
+        settings = My.Forms.SettingForm
+        settings.Show()
+        Assert.That(settings.Visible And settings.ProfileListBox.Items.Count = 0)
     End Sub
 
     <Test>
@@ -56,6 +65,7 @@ Public Class SettingFormTests
     Public Sub AutoConfigureBacksUpThenPatchesProfileAndCopiesPluginFiles()
         Dim settings As SettingForm = OpenSettings("<profile><Preferences></Preferences></profile>")
         Dim backup As String = Path.Combine(Mach3Folder, "backup.xml")
+        Environment.CurrentDirectory = Mach3Folder ' as when started from the Run key
         Answer(AddressOf settings.ButtonAutoConfigureSettings.PerformClick, Reply(DialogResult.Yes), Pick(backup))
         Dim question As String = My.Resources.Uyari10.Replace("XML", Mach3Folder & "\Mach3Mill.XML")
         Assert.That(Messages, [Is].EqualTo({question, "Mach3Mill.xml", My.Resources.Uyari11}))

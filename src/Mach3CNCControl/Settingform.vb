@@ -19,7 +19,7 @@ Public Class SettingForm
     Private Sub SettingForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         'Mach3Dir klasörü seçili ise onları yükle
-        If My.Settings.mach3dir <> "" Then
+        If My.Settings.mach3dir <> "" AndAlso Directory.Exists(My.Settings.mach3dir) Then
             'Bir önceki seçilen yol; MySetting dosyasından okunup yükleniyor.
             LabelDirectory.Text = My.Settings.mach3dir
             'önceki seçilen yoldaki xml dosyaları okuna okuna liste kutusu dolduruluyor
@@ -27,7 +27,7 @@ Public Class SettingForm
             For Each foundFile As String In xmlFiles
                 ' List items hold bare profile names, and later code appends ".xml" to rebuild the
                 ' file path.
-                Dim target As String = Replace(System.IO.Path.GetFileName(foundFile), ".xml", "")
+                Dim target As String = Replace(System.IO.Path.GetFileName(foundFile), ".xml", "", Compare:=CompareMethod.Text)
                 ProfileListBox.Items.Add(target)
             Next
             'liste dolduruluyor
@@ -54,7 +54,7 @@ Public Class SettingForm
     End Sub
 
     Private Sub ProfileListBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ProfileListBox.SelectedIndexChanged
-        If Not isLoading Then
+        If Not isLoading AndAlso ProfileListBox.SelectedIndex <> -1 Then
             'Seçilen Profil ismini al
             Dim selectedProfile As String = ProfileListBox.Text
             ' Seçilen profili göster
@@ -76,6 +76,7 @@ Public Class SettingForm
         If df.ShowDialog = DialogResult.OK Then
             ' Listeyi de temizle ki tekrar ayrı dizinler eklensin.
             ProfileListBox.Items.Clear() 'Listenin tamamını temizler
+            PanelSet.Visible = False ' until a profile of the new folder is chosen
 
             Dim Directory As String = df.SelectedPath 'seçilen klasör yolunu değişken dosya yoluna at 
 
@@ -86,7 +87,7 @@ Public Class SettingForm
             For Each foundFile As String In xmlFiles
 
                 'içerisinden .xml harflerini sil
-                Dim target As String = Replace(System.IO.Path.GetFileName(foundFile), ".xml", "")
+                Dim target As String = Replace(System.IO.Path.GetFileName(foundFile), ".xml", "", Compare:=CompareMethod.Text)
 
                 'Add it to the ListBox
                 ProfileListBox.Items.Add(target)
@@ -152,7 +153,7 @@ Public Class SettingForm
     End Sub
 
     ''' <summary>
-    ''' Source paths are relative, so they resolve against the working directory. The
+    ''' The plugin files are copied from the program's folder. The
     ''' macros\&lt;profile&gt; folder must already exist, or File.Copy throws after the XML has been
     ''' rewritten.
     ''' </summary>
@@ -220,10 +221,10 @@ Public Class SettingForm
         My.Computer.FileSystem.WriteAllText(dir + "\" + profile + ".xml", Content, False) 'append False: dosyanın üzerine yazar
 
         'conf dosyasını yaz .
-        File.Copy("ConfigurationFiles\TCPModBus.cfg", dir + "\macros\" + profile + "\TCPModBus.cfg", True)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ConfigurationFiles\TCPModBus.cfg"), dir + "\macros\" + profile + "\TCPModBus.cfg", True)
 
         'Brains dosyasını yaz.
-        My.Computer.FileSystem.CopyDirectory("BrainFiles", dir + "\Brains", True)
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BrainFiles"), dir + "\Brains", True)
 
         'Ayar tamamlandı, yeniden başlatmalı mısın?
         MessageBox.Show(My.Resources.Uyari11, My.Resources.Uyari9)
