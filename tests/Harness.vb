@@ -144,7 +144,7 @@ Public MustInherit Class Harness
 
     ''' <summary>Sends lines to the file-browser port on one connection, as the phone does, and returns the list up to END_OF_LIST.</summary>
     Protected Function Phone(ParamArray lines() As String) As List(Of String)
-        If phoneClient Is Nothing Then phoneClient = New TcpClient("127.0.0.1", 24542)
+        If phoneClient Is Nothing Then phoneClient = New TcpClient("127.0.0.1", 24542) With {.ReceiveTimeout = 5000}
         Dim reader As New StreamReader(phoneClient.GetStream())
         Dim writer As New StreamWriter(phoneClient.GetStream())
         For Each line As String In lines

@@ -27,7 +27,10 @@ Public Class MainFormTests
         Dim firstCode As Image = form.Pic_code.Image
         form.ComboBox1.SelectedIndex = 1
         Assert.That(form.Pic_code.Image, [Is].Not.SameAs(firstCode))
-        Assert.That(AddressesOf(form.ComboBox1.Text), Has.Member(form.Comp_ipaddress.Text))
+        For index As Integer = form.ComboBox1.Items.Count - 1 To 1 Step -1 ' .ci/run gives one adapter two addresses, the other none
+            form.ComboBox1.SelectedIndex = index
+            Assert.That(AddressesOf(form.ComboBox1.Text), Has.Member(form.Comp_ipaddress.Text))
+        Next
         Reopen(form)
         Assert.That(OpenMain().ComboBox1.SelectedIndex, [Is].EqualTo(1))
     End Sub
@@ -155,7 +158,7 @@ Public Class MainFormTests
         Phone("LOAD_FILE:/jobs/part.tap", "start")
         Assert.That(OutputLines(), [Is].Empty)
         StartMach3()
-        Phone("LOAD_FILE:/jobs/part.tap", "start")
+        Phone("LOAD_FILE:/jobs/notes.pdf", "LOAD_FILE:/jobs/part.tap", "start")
         Assert.That(OutputLines(), [Is].EqualTo({"DoOEMButton 169", "LoadFile /jobs/part.tap"}))
     End Sub
 
@@ -167,6 +170,18 @@ Public Class MainFormTests
         Dim edited As String = Path.Combine(Path.GetTempPath(), "Edited_GCode.tap")
         Assert.That(File.ReadAllLines(edited), [Is].EqualTo({"G0 X1", "G1 Y2"}))
         Assert.That(OutputLines(), [Is].EqualTo({"DoOEMButton 169", "LoadFile " & edited}))
+        Using second As New TcpClient("127.0.0.1", 24542)
+            Dim secondWriter As New StreamWriter(second.GetStream()) With {.AutoFlush = True}
+            secondWriter.WriteLine("START_EDITED_FILE")
+            secondWriter.WriteLine("G0 X3")
+            Threading.Thread.Sleep(300)
+            Assert.That(Phone(Mach3Folder), Has.Member(Path.Combine(Mach3Folder, "macros")), "the first phone browses while the second sends")
+            secondWriter.WriteLine("END_EDITED_FILE")
+            WaitFor(Function() OutputLines().Length = 4)
+        End Using
+        Assert.That(File.ReadAllLines(edited), [Is].EqualTo({"G0 X3"}))
+        Threading.Thread.Sleep(300)
+        Assert.That(Phone("start"), Has.Member(Path.Combine(Mach3Folder, "macros")), "the first phone outlives the second")
     End Sub
 
     <Test>

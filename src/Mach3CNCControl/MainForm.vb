@@ -28,10 +28,11 @@ Public Class MainForm
     Private isRunning As Boolean = False
     Private ReadOnly writerLock As New Object
 
-    Private isReceivingFile As Boolean = False
-    Private tempFileLines As New List(Of String)
+    ' Each phone is served on a thread of its own, so an edited file and a folder list belong to that thread.
+    <ThreadStatic> Private Shared isReceivingFile As Boolean
+    <ThreadStatic> Private Shared tempFileLines As List(Of String)
 
-    Private DirList As New List(Of String)
+    <ThreadStatic> Private Shared DirList As List(Of String)
     Private ReadOnly KabulEdilenUzantilar As New List(Of String) From {".tap", ".nc", ".ncc", ".ngc", ".cnc", ".txt", ".gcode", ".gc", ".mpr"}
 
 
@@ -52,8 +53,10 @@ Public Class MainForm
             For Each uni As UnicastIPAddressInformation In uniAddresses
                 If uni.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Then
                     iplist.Add(uni.Address.ToString)
+                    Exit For ' one address for each adapter in the list
                 End If
             Next
+            If iplist.Count < ComboBox1.Items.Count Then ComboBox1.Items.RemoveAt(ComboBox1.Items.Count - 1) ' no IPv4 address
         Next
 
         Comp_name.Text = GetHostName()
@@ -154,6 +157,9 @@ Public Class MainForm
     End Sub
 
     Private Sub HandleClient(tcpClient As TcpClient)
+        Dim writer As StreamWriter = Nothing
+        tempFileLines = New List(Of String)
+        DirList = New List(Of String)
         Try
             Using networkStream As NetworkStream = tcpClient.GetStream()
                 Using reader As New StreamReader(networkStream)
@@ -200,7 +206,8 @@ Public Class MainForm
 
                 If line.StartsWith("LOAD_FILE:") Then
                     Dim filePath As String = line.Substring(10)
-                    SaveAndLoadToMach3(tempFileLines, filePath)
+                    ' Only the G-code files that the folder list offers are loaded.
+                    If KabulEdilenUzantilar.Contains(Path.GetExtension(filePath).ToLowerInvariant()) Then SaveAndLoadToMach3(tempFileLines, filePath)
                     Exit Sub
                 End If
 
