@@ -169,7 +169,7 @@ Public Class MainForm
                         Dim line As String = reader.ReadLine()
                         If line Is Nothing Then Exit While
 
-                        HandleClientMessage_Safe(line, writer)
+                        HandleClientMessage(line, writer)
                     End While
                 End Using
             End Using
@@ -185,7 +185,7 @@ Public Class MainForm
     End Sub
 
 
-    Private Sub HandleClientMessage_Safe(line As String, writer As StreamWriter)
+    Private Sub HandleClientMessage(line As String, writer As StreamWriter)
         If line Is Nothing Then Exit Sub
         Try
             Dim trimmedLine = line.Trim()
@@ -512,7 +512,7 @@ Public Class MainForm
         End Try
     End Sub
 
-    Private Async Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Async Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Try
             isRunning = False
