@@ -48,7 +48,6 @@ Public Class MainForm
             ComboBox1.Items.Add(netInterface.Description)
 
             Dim uniAddresses As UnicastIPAddressInformationCollection = netInterface.GetIPProperties().UnicastAddresses
-            Dim ipProps As IPInterfaceProperties = netInterface.GetIPProperties()
 
             For Each uni As UnicastIPAddressInformation In uniAddresses
                 If uni.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Then
@@ -64,10 +63,6 @@ Public Class MainForm
         If (ComboBox1.Items.Count > My.Settings.netadapter) Then
             ComboBox1.SelectedIndex = My.Settings.netadapter
         End If
-
-        Dim myVersion = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
-
-        easyModbusTCPServer = New ModbusServer
 
         easyModbusTCPServer.Listen()
 
@@ -110,7 +105,7 @@ Public Class MainForm
         End If
 
         ModClient.IPAddress = "127.0.0.1"
-        ModClient.Port = "502"
+        ModClient.Port = 502
 
         Try
             ModClient.Connect()
