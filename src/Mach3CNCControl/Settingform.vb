@@ -237,7 +237,7 @@ Public Class SettingForm
         ' .reg string values escape backslashes, so C:\Mach3 becomes C:\\Mach3\\Mach3.exe.
         Dim binPath As String = mach3Yolu.Replace("\", "\\") + "\\Mach3.exe" ' "\" karakterini "\\" ile değiştiriyoruz.
 
-        ' 1. Kayıt defteri dosyasını oluştur
+        ' Kayıt defteri dosyasını oluştur
         Dim regFileContent As String = $"Windows Registry Editor Version 5.00
 
 [HKEY_CLASSES_ROOT\CLSID\{{CA7992B2-2653-4342-8061-D7D385C07809}}]
@@ -267,7 +267,7 @@ Public Class SettingForm
             ' Uygulamanın zaten bu dosyayı oluşturmuş olabileceğinden üzerine yaz.
             System.IO.File.WriteAllText(path, regFileContent, System.Text.Encoding.Unicode)
 
-            ' 3. .reg dosyasını başlat. Kullanıcıya .reg ile kayıt defterine ekleme önerisi sunulacak.
+            ' .reg dosyasını başlat. Kullanıcıya .reg ile kayıt defterine ekleme önerisi sunulacak.
             Process.Start(path)
         Catch ex As Exception
             MessageBox.Show(String.Format("Kayıt defteri dosyası oluşturulurken veya başlatılırken hata oluştu: {0}", ex.Message), "Kritik Hata")
